@@ -15,7 +15,7 @@ Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LicenseSettings.MachineGuid = System.Environment.MachineName
         LicenseSettings.LicenseKey = GetSetting(LicenseSettings.SettingsAppName, "Settings", "LicenseKey")
-        LicenseSettings.IsRegistered = LicenseSettings.CheckLicenseKey(LicenseSettings.LicenseKey)
+        LicenseSettings.IsRegistered = LicenseSettings.ValidateLicense(LicenseSettings.LicenseKey)
 
 		Dim version As String = ""
 		Try

@@ -36,9 +36,9 @@ Partial Class frmMainEN
         ' Check for existing serial number
         LicenseSettings.MachineGuid = Environment.MachineName
         ' An empty key is stored as the default when nothing has been saved yet. Registration is
-        ' then decided by VerifyLicenseKey.
+        ' then decided by ValidateLicense.
         LicenseSettings.LicenseKey = GetSetting(LicenseSettings.SettingsAppName, "Settings", "LicenseKey", "")
-        LicenseSettings.IsRegistered = LicenseSettings.VerifyLicenseKey(LicenseSettings.LicenseKey)
+        LicenseSettings.IsRegistered = LicenseSettings.ValidateLicense(LicenseSettings.LicenseKey)
         ' End check for existing serial number
 
         Dim version As String = ""
