@@ -17,7 +17,11 @@ Namespace My
         
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.ns4.frmMainEN
+            If Global.System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "zh" Then
+                Me.MainForm = Global.ns3.frmMain
+            Else
+                Me.MainForm = Global.ns4.frmMainEN
+            End If
         End Sub
     End Class
 End Namespace

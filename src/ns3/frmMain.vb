@@ -445,7 +445,7 @@ Class frmMain
     End Sub
 
     Private Sub btnRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegister.Click
-        frmRegisterCN.ShowDialog()
+        My.Forms.frmRegister.ShowDialog()
     End Sub
 
     Private Sub backgroundWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs)
