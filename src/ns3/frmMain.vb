@@ -255,6 +255,23 @@ Class frmMain
         End If
     End Sub
 
+    Private Sub btnAddImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim ofd As New OpenFileDialog
+        ofd.Title = "请选择要添加的图片:"
+        ofd.Filter = "图片文件|*.jpg;*.jpeg;*.png;*.bmp;*.tif;*.tiff"
+        ofd.Multiselect = True
+        If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            Dim lastrowIndex As Integer = -1
+            ' Each file is added with its own folder as its root.
+            For Each f As String In ofd.FileNames
+                lastrowIndex = addRow(f, IO.Path.GetDirectoryName(f))
+            Next
+            If lastrowIndex <> -1 Then
+                dvImages.FirstDisplayedScrollingRowIndex = lastrowIndex
+            End If
+        End If
+    End Sub
+
     Private Sub btnAddFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddFolder.Click
         Dim fbd As New FolderBrowserDialog
         fbd.Description = "请选择要添加的目录，该目录下所有图片文件将会被添加到列表里:"
@@ -285,6 +302,22 @@ Class frmMain
             thdSend.Start()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Adds a pending row (state 0) and returns its index. A file that is not a readable image is
+    ''' listed without an image size, and its row fails when a run reaches it.
+    ''' </summary>
+    Private Function addRow(ByVal fileName As String, ByVal rootPath As String) As Integer
+        Dim imgSize As String = ""
+        Try
+            Using img As Image = Image.FromFile(fileName)
+                imgSize = img.Width & " x " & img.Height
+            End Using
+        Catch ex As Exception
+
+        End Try
+        Return dvImages.Rows.Add(fileName, Math.Ceiling(FileLen(fileName) / 1024).ToString("#,##0") & " KB", imgSize, 0, rootPath)
+    End Function
 
     Private Sub btnClearAll_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearAll.ButtonClick
         Dim result = MsgBox("你确定要清空列表吗?" & Space(10), MsgBoxStyle.Question + MsgBoxStyle.YesNo, "提示")

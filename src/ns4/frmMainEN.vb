@@ -284,6 +284,26 @@ Partial Class frmMainEN
         End If
     End Sub
 
+    Private Sub btnAddImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim fd As New OpenFileDialog
+        fd.Title = "请选择您要添加的图像。"
+        fd.Filter = "图像文件|*.jpg;*.jpeg;*.png;*.bmp;*.tif;*.tiff"
+        fd.Multiselect = True
+
+        If fd.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Dim lastIndex As Integer = -1
+
+            ' Each file is its own root, so its result goes straight into the save folder.
+            For Each file As String In fd.FileNames
+                lastIndex = AddImageIntoList(file, Path.GetDirectoryName(file))
+            Next
+
+            If lastIndex <> -1 Then
+                dvImages.FirstDisplayedScrollingRowIndex = lastIndex
+            End If
+        End If
+    End Sub
+
     Private Sub btnAddFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddFolder.Click
         Dim fd As New FolderBrowserDialog
         fd.Description = "请选择一个文件夹，这个文件夹及其子文件夹下的所有图像将被添加到列表中。"
@@ -320,6 +340,22 @@ Partial Class frmMainEN
             verifiedLicenseKey.Start()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Adds a pending row and returns its index. A file that can't be read as an image is still
+    ''' listed, with no image size, and fails when a run reaches it.
+    ''' </summary>
+    Private Function AddImageIntoList(ByVal file As String, ByVal root As String) As Integer
+        Dim dimensions As String = ""
+        Try
+            Using img As Image = Image.FromFile(file)
+                dimensions = img.Width & " x " & img.Height
+            End Using
+        Catch ex As Exception
+        End Try
+
+        Return dvImages.Rows.Add(file, Math.Ceiling(FileLen(file) / 1024).ToString("#,##0") + " KB", dimensions, 0, root)
+    End Function
 
     Private Sub btnClearAll_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearAll.ButtonClick
         Dim result As MsgBoxResult = MsgBox("您确定要删除所有项目吗？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "信息")
