@@ -481,6 +481,29 @@ Class frmMain
         My.Forms.frmRegister.ShowDialog()
     End Sub
 
+    Private Sub backgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+        Dim param As ImageJob = e.Argument
+        For i As Integer = 0 To param.FileNames.Count - 1
+            If backgroundWorker.CancellationPending = True Then
+                e.Cancel = True
+                Exit For
+            End If
+            backgroundWorker.ReportProgress(-1, i)
+
+            Dim srcFile As String = param.FileNames(i)
+            Try
+                ' Subfolders below the row's root are kept under the save location.
+                Dim destFile As String = IO.Path.Combine(param.SaveLocation, srcFile.Substring(param.RootPaths(i).Length).TrimStart(IO.Path.DirectorySeparatorChar))
+                Dim format As ImageFormat = getImageFormat(IO.Path.GetExtension(srcFile))
+                App.Imaging.ImageShrinker.Shrink(srcFile, destFile, format, getCodecInfo(format), param.MaxFileSize, param.MaxWidth, param.MaxHeight)
+                backgroundWorker.ReportProgress(i, 1)
+            Catch ex As Exception
+                collErrorFiles.Add(srcFile)
+                backgroundWorker.ReportProgress(i, -1)
+            End Try
+        Next
+    End Sub
+
     Private Sub backgroundWorker_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs)
         Dim pIndex As Integer = e.ProgressPercentage
         ' ProgressPercentage is overloaded. -1 means UserState is a row index to select and scroll

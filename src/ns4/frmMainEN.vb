@@ -533,6 +533,31 @@ Partial Class frmMainEN
         My.Forms.frmRegisterEN.ShowDialog()
     End Sub
 
+    Private Sub bg_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+        Dim options As ProcessingOptions = e.Argument
+
+        For i As Integer = 0 To options.FileNames.Count - 1
+            If bg.CancellationPending Then
+                e.Cancel = True
+                Exit For
+            End If
+
+            bg.ReportProgress(-1, i)
+
+            Dim file As String = options.FileNames(i)
+            Try
+                ' The result keeps the file's path below its root, inside the save folder.
+                Dim target As String = Path.Combine(options.SaveFolder, file.Substring(options.RootPaths(i).Length).TrimStart(Path.DirectorySeparatorChar))
+                Dim format As ImageFormat = GetImageFormat(Path.GetExtension(file))
+                App.Imaging.ImageShrinker.Shrink(file, target, format, GetEncoder(format), options.MaxFileSize, options.MaxWidth, options.MaxHeight)
+                bg.ReportProgress(i, 1)
+            Catch ex As Exception
+                q.Add(file)
+                bg.ReportProgress(i, -1)
+            End Try
+        Next
+    End Sub
+
     Private Sub bg_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs)
         Select Case e.ProgressPercentage
             ' A progress value of -1 is a selection message, with the row index in UserState. Up
