@@ -1,0 +1,64 @@
+Imports System.IO
+Imports System.Drawing.Imaging
+
+Public Class ListTests
+    <Theory>
+    <InlineData("ns4.frmMainEN", "AddImageIntoList")>
+    <InlineData("ns3.frmMain", "addRow")>
+    Public Sub FolderImagesAreListedWithTheirSizesAndRoot(ByVal window As String, ByVal rowBuilder As String)
+        Dim folder As String = NewFolder()
+        MakeImage(Path.Combine(folder, "a.png"), 40, 30, ImageFormat.Png)
+        MakeImage(Path.Combine(folder, "sub", "b.jpg"), 20, 10, ImageFormat.Jpeg)
+        File.WriteAllText(Path.Combine(folder, "sub", "x.jpg"), "not an image")
+
+        Ui.Run(Sub()
+                   Dim f As Form = Open(window)
+                   Dim grid As DataGridView = Part(f, "dvImages")
+                   For Each file As String In My.Computer.FileSystem.GetFiles(folder, FileIO.SearchOption.SearchAllSubDirectories, "*.jpg", "*.png")
+                       Assert.Equal(grid.RowCount, Invoke(f, rowBuilder, file, folder))
+                   Next
+
+                   Dim rows = grid.Rows.Cast(Of DataGridViewRow)().OrderBy(Function(r) CStr(r.Cells("fileName").Value)).ToList()
+                   Assert.Equal({Path.Combine(folder, "a.png"), Path.Combine(folder, "sub", "b.jpg"), Path.Combine(folder, "sub", "x.jpg")}, rows.Select(Function(r) CStr(r.Cells("fileName").Value)))
+                   Assert.Equal({"40 x 30", "20 x 10", ""}, rows.Select(Function(r) CStr(r.Cells("imageSize").Value)))
+                   Assert.Equal("1 KB", rows(2).Cells("fileSize").Value)
+                   Assert.All(rows, Sub(r)
+                                        Assert.Equal(0, r.Cells("state").Value)
+                                        Assert.Equal(folder, r.Cells("root").Value)
+                                    End Sub)
+                   f.Dispose()
+               End Sub)
+    End Sub
+
+    <Theory>
+    <InlineData("ns4.frmMainEN")>
+    <InlineData("ns3.frmMain")>
+    Public Sub ListUpkeepAsksFirst(ByVal window As String)
+        Ui.Run(Sub()
+                   Dim f As Form = Open(window)
+                   Dim grid As DataGridView = Part(f, "dvImages")
+                   For Each state As Integer In {1, 0, -1, 1}
+                       grid.Rows.Add("file" & grid.RowCount, "1 KB", "1 x 1", state, "root")
+                   Next
+
+                   Using answerer As New Answerer(DialogResult.Yes)
+                       grid.ClearSelection()
+                       grid.Rows(1).Selected = True
+                       Part(f, "btnRemoveSelected").PerformClick()
+                       Assert.Equal({"file0", "file2", "file3"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(0).Value))
+
+                       Part(f, "btnRemoveFinished").PerformClick()
+                       Assert.Equal({"file2"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(0).Value))
+
+                       answerer.Answer = DialogResult.No
+                       Part(f, "btnClearAll").PerformButtonClick()
+                       Assert.Equal(1, grid.RowCount)
+                       answerer.Answer = DialogResult.Yes
+                       Part(f, "btnClearAll").PerformButtonClick()
+                       Assert.Equal(0, grid.RowCount)
+                       Assert.Equal(4, answerer.Messages.Count)
+                   End Using
+                   f.Dispose()
+               End Sub)
+    End Sub
+End Class
