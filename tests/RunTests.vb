@@ -13,6 +13,16 @@ Public Class RunTests
         Return Part(f, "dvImages")
     End Function
 
+    ''' <summary>A new folder of count copies of one square image.</summary>
+    Private Shared Function Copies(ByVal count As Integer, ByVal side As Integer) As String
+        Dim folder As String = NewFolder()
+        Dim first As String = MakeImage(Path.Combine(folder, "0.png"), side, side, ImageFormat.Png)
+        For i As Integer = 1 To count - 1
+            File.Copy(first, Path.Combine(folder, i & ".png"))
+        Next
+        Return folder
+    End Function
+
     Private Shared Sub SetLimit(ByVal f As Form, ByVal name As String, ByVal value As String)
         Part(f, "chk" & name).Checked = True
         Part(f, "txt" & name).Text = value
@@ -156,6 +166,20 @@ Public Class RunTests
                    Part(f, "btnExit").PerformClick()
                    WaitFor(Function() Part(f, "btnExit").Text = "退出")
                    Assert.Equal(0, Part(f, "dvImages").Rows(19).Cells("state").Value)
+                   f.Dispose()
+               End Sub)
+    End Sub
+
+    <Theory>
+    <InlineData("ns4.frmMainEN")>
+    <InlineData("ns3.frmMain")>
+    Public Sub ARunFasterThanTheWindowFinishesEveryRow(ByVal window As String)
+        Dim folder As String = Copies(1000, 20)
+        Ui.Run(Sub()
+                   Dim f As Form = Open(window)
+                   List(f, folder, Directory.GetFiles(folder))
+                   SetLimit(f, "Width", "10")
+                   Assert.Equal(Enumerable.Repeat(1, 1000), RunToEnd(f, NewFolder()))
                    f.Dispose()
                End Sub)
     End Sub

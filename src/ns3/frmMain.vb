@@ -521,7 +521,9 @@ Class frmMain
         Else
             dvImages.Rows(e.ProgressPercentage).Cells("state").Value = e.UserState
         End If
-        Application.DoEvents()
+        ' Repaints the grid only. Pumping messages here would run the next report inside this one,
+        ' nesting deeper with each report until the stack overflows.
+        dvImages.Update()
     End Sub
 
     Private Sub backgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)

@@ -577,7 +577,9 @@ Partial Class frmMainEN
                 dvImages.Rows(e.ProgressPercentage).Cells("state").Value = e.UserState
         End Select
 
-        Application.DoEvents()
+        ' Only the grid is repainted: pumping messages here would nest each next report inside
+        ' this one until the stack overflows.
+        dvImages.Update()
     End Sub
 
     Private Sub bg_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
