@@ -171,6 +171,31 @@ Public Class RunTests
     End Sub
 
     <Theory>
+    <InlineData("ns4.frmMainEN", "bg")>
+    <InlineData("ns3.frmMain", "backgroundWorker")>
+    Public Sub DuringARunAddFolderListsButStartAndClearAllWait(ByVal window As String, ByVal worker As String)
+        Dim folder As String = Copies(100, 1000), more As String = NewFolder()
+        MakeImage(Path.Combine(more, "late.png"), 10, 10, ImageFormat.Png)
+        Ui.Run(Sub()
+                   Dim f As Form = Open(window)
+                   Dim grid As DataGridView = List(f, folder, Directory.GetFiles(folder))
+                   SetLimit(f, "Width", "10")
+                   Part(f, "txtSaveLocation").Text = NewFolder()
+                   Part(f, "btnStart").PerformClick()
+                   Using answerer As New Answerer(DialogResult.OK) With {.Folder = more}
+                       Part(f, "btnAddFolder").PerformClick()
+                       Assert.True(Field(f, worker).IsBusy)
+                       Part(f, "btnStart").PerformClick()
+                       Part(f, "btnClearAll").PerformButtonClick()
+                   End Using
+                   WaitFor(Function() Part(f, "btnExit").Text = "退出")
+                   Assert.Equal(Enumerable.Repeat(1, 100).Concat({0}), grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CInt(r.Cells("state").Value)))
+                   Assert.True(Part(f, "btnStart").Enabled AndAlso Part(f, "btnClearAll").Enabled)
+                   f.Dispose()
+               End Sub)
+    End Sub
+
+    <Theory>
     <InlineData("ns4.frmMainEN")>
     <InlineData("ns3.frmMain")>
     Public Sub ARunFasterThanTheWindowFinishesEveryRow(ByVal window As String)

@@ -101,12 +101,13 @@ End Module
 
 ''' <summary>
 ''' Answers every modal window the code under test opens (message boxes and dialogs) with the
-''' given result, and records what was shown.
+''' given result, picks Folder in a folder dialog, and records what was shown.
 ''' </summary>
 Class Answerer
     Implements IDisposable
 
     Public Answer As DialogResult
+    Public Folder As String
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Windows As New List(Of String)
     Private WithEvents Ticker As New System.Windows.Forms.Timer With {.Interval = 50}
@@ -122,6 +123,10 @@ Class Answerer
                 Windows.Add(f.GetType().Name)
                 Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                 If text IsNot Nothing Then Messages.Add(text.GetValue(f))
+                For Each c As Control In f.Controls
+                    Dim owner As FieldInfo = c.GetType().GetField("parentDialog", BindingFlags.Instance Or BindingFlags.NonPublic)
+                    If owner IsNot Nothing Then CType(owner.GetValue(c), FolderBrowserDialog).SelectedPath = Folder
+                Next
                 f.DialogResult = Answer
             End If
         Next

@@ -199,9 +199,11 @@ Class frmMain
         ' Error files are collected per run, so entries from the previous run are dropped here.
         collErrorFiles.Clear()
 
-        ' Start stays disabled until RunWorkerCompleted. Calling RunWorkerAsync on a busy worker
-        ' throws InvalidOperationException.
+        ' Start and the list upkeep stay disabled until RunWorkerCompleted. Calling RunWorkerAsync
+        ' on a busy worker throws InvalidOperationException, and progress reports address rows by
+        ' their index.
         btnStart.Enabled = False
+        btnClearAll.Enabled = False
 
         ' ImageJob is a structure, so RunWorkerAsync receives a boxed copy. The two lists inside
         ' it are still the same List instances.
@@ -278,7 +280,7 @@ Class frmMain
         fbd.ShowNewFolderButton = False
         If fbd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' Start is disabled while the scan pumps messages with DoEvents, so a run cannot begin
-            ' on a half-filled list.
+            ' on a half-filled list. It comes back only when no run is busy.
             btnStart.Enabled = False
 
             Dim selectPath As String = fbd.SelectedPath
@@ -292,7 +294,7 @@ Class frmMain
                 dvImages.FirstDisplayedScrollingRowIndex = lastrowIndex
             End If
 
-            btnStart.Enabled = True
+            btnStart.Enabled = Not backgroundWorker.IsBusy
         End If
 
         If LicenseSettings.IsRegistered = True AndAlso LicenseSettings.IsOnlineCheckDone = False Then
@@ -528,6 +530,7 @@ Class frmMain
 
     Private Sub backgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         btnStart.Enabled = True
+        btnClearAll.Enabled = True
         btnExit.Text = "退出"
     End Sub
 

@@ -227,7 +227,10 @@ Partial Class frmMainEN
         End If
 
         q.Clear()
+        ' Start and the list upkeep stay disabled until bg_RunWorkerCompleted: a busy worker can't
+        ' run again, and progress reports address rows by their index.
         btnStart.Enabled = False
+        btnClearAll.Enabled = False
 
         Dim str1 As ProcessingOptions = New ProcessingOptions()
         str1.FileNames = New List(Of String)
@@ -311,7 +314,7 @@ Partial Class frmMainEN
 
         If fd.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' Start stays disabled while DoEvents lets the UI repaint during a long recursive
-            ' scan.
+            ' scan, and after it while a run is busy.
             btnStart.Enabled = False
 
             Dim folder As String = fd.SelectedPath
@@ -329,7 +332,7 @@ Partial Class frmMainEN
                 dvImages.FirstDisplayedScrollingRowIndex = lastIndex
             End If
 
-            btnStart.Enabled = True
+            btnStart.Enabled = Not bg.IsBusy
         End If
 
         If LicenseSettings.IsRegistered AndAlso Not LicenseSettings.IsOnlineCheckDone Then
@@ -584,6 +587,7 @@ Partial Class frmMainEN
 
     Private Sub bg_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         btnStart.Enabled = True
+        btnClearAll.Enabled = True
         btnExit.Text = "退出"
     End Sub
 End Class
