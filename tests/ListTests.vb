@@ -61,4 +61,38 @@ Public Class ListTests
                    f.Dispose()
                End Sub)
     End Sub
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Shared Function setfsuid(ByVal uid As Integer) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Shared Function chmod(ByVal path As String, ByVal mode As Integer) As Integer
+    End Function
+
+    <Theory>
+    <InlineData("ns4.frmMainEN")>
+    <InlineData("ns3.frmMain")>
+    Public Sub AddFolderReportsASubfolderItCantRead(ByVal window As String)
+        Dim folder As String = NewFolder(), locked As String = Path.Combine(folder, "locked")
+        MakeImage(Path.Combine(folder, "a.png"), 10, 10, ImageFormat.Png)
+        Directory.CreateDirectory(locked)
+        chmod(locked, 0)
+
+        Ui.Run(Sub()
+                   Dim f As Form = Open(window)
+                   Using answerer As New Answerer(DialogResult.OK) With {.Folder = folder}
+                       ' This thread reads files as an ordinary account does: root could read them all.
+                       Dim own As Integer = setfsuid(65534)
+                       Try
+                           Part(f, "btnAddFolder").PerformClick()
+                       Finally
+                           setfsuid(own)
+                       End Try
+                       Assert.Contains(locked, Assert.Single(answerer.Messages))
+                   End Using
+                   Assert.True(Part(f, "btnStart").Enabled)
+                   f.Dispose()
+               End Sub)
+    End Sub
 End Class

@@ -285,11 +285,17 @@ Class frmMain
 
             Dim selectPath As String = fbd.SelectedPath
             Dim lastrowIndex As Integer = -1
-            ' Searches all subfolders. Each file is added with the chosen folder as its root.
-            For Each f As String In My.Computer.FileSystem.GetFiles(selectPath, FileIO.SearchOption.SearchAllSubDirectories, "*.jpg", "*.jpeg", "*.png", "*.bmp", "*.tif", "*.tiff")
-                lastrowIndex = addRow(f, selectPath)
-                Application.DoEvents()
-            Next
+            ' Searches all subfolders. Each file is added with the chosen folder as its root. A
+            ' subfolder that can't be read ends the search before any row is added, with a message
+            ' that names it.
+            Try
+                For Each f As String In My.Computer.FileSystem.GetFiles(selectPath, FileIO.SearchOption.SearchAllSubDirectories, "*.jpg", "*.jpeg", "*.png", "*.bmp", "*.tif", "*.tiff")
+                    lastrowIndex = addRow(f, selectPath)
+                    Application.DoEvents()
+                Next
+            Catch ex As UnauthorizedAccessException
+                MsgBox(ex.Message & Space(10), MsgBoxStyle.Exclamation, "提示")
+            End Try
             If lastrowIndex <> -1 Then
                 dvImages.FirstDisplayedScrollingRowIndex = lastrowIndex
             End If

@@ -320,11 +320,17 @@ Partial Class frmMainEN
             Dim folder As String = fd.SelectedPath
             Dim lastIndex As Integer = -1
 
-            For Each file As String In My.Computer.FileSystem.GetFiles(folder, FileIO.SearchOption.SearchAllSubDirectories, "*.jpg", "*.jpeg", "*.png", "*.bmp", "*.tif", "*.tiff")
-                lastIndex = AddImageIntoList(file, folder)
+            ' A subfolder that can't be read ends the scan before any row is added, with a message
+            ' that names it.
+            Try
+                For Each file As String In My.Computer.FileSystem.GetFiles(folder, FileIO.SearchOption.SearchAllSubDirectories, "*.jpg", "*.jpeg", "*.png", "*.bmp", "*.tif", "*.tiff")
+                    lastIndex = AddImageIntoList(file, folder)
 
-                Application.DoEvents()
-            Next
+                    Application.DoEvents()
+                Next
+            Catch ex As UnauthorizedAccessException
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "信息")
+            End Try
 
             ' lastIndex stays -1 only when no matching file was found. In that case the scroll
             ' position is left alone.
