@@ -12,8 +12,8 @@ Public Class LicenseTests
     End Sub
 
     <Theory>
-    <InlineData("ns6.frmRegisterEN")>
-    <InlineData("ns5.frmRegister")>
+    <InlineData("App.Forms.frmRegisterEN")>
+    <InlineData("App.Forms.frmRegister")>
     Public Sub RegisterDialogRefusesEmptyAndInvalidKeys(ByVal dialog As String)
         Ui.Run(Sub()
                    SaveSetting(SettingsAppName, "Settings", "LicenseKey", "saved before")
@@ -39,8 +39,8 @@ Public Class LicenseTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub OnlineCheckFromBrowseRevokesARefusedRegistration(ByVal window As String)
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()

@@ -3,8 +3,8 @@ Imports System.Drawing.Imaging
 
 Public Class ListTests
     <Theory>
-    <InlineData("ns4.frmMainEN", "AddImageIntoList")>
-    <InlineData("ns3.frmMain", "addRow")>
+    <InlineData("App.Forms.frmMainEN", "AddImageIntoList")>
+    <InlineData("App.Forms.frmMain", "addRow")>
     Public Sub FolderImagesAreListedWithTheirSizesAndRoot(ByVal window As String, ByVal rowBuilder As String)
         Dim folder As String = NewFolder()
         MakeImage(Path.Combine(folder, "a.png"), 40, 30, ImageFormat.Png)
@@ -31,8 +31,8 @@ Public Class ListTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub ListUpkeepAsksFirst(ByVal window As String)
         Ui.Run(Sub()
                    Dim f As Form = Open(window)
@@ -71,8 +71,8 @@ Public Class ListTests
     End Function
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub AddFolderReportsASubfolderItCantRead(ByVal window As String)
         Dim folder As String = NewFolder(), locked As String = Path.Combine(folder, "locked")
         MakeImage(Path.Combine(folder, "a.png"), 10, 10, ImageFormat.Png)

@@ -3,12 +3,12 @@ Imports System.Drawing.Imaging
 
 ''' <summary>The limits, the resize run through Start and the worker, and closing.</summary>
 Public Class RunTests
-    Private Shared ReadOnly Windows As String() = {"ns4.frmMainEN", "ns3.frmMain"}
+    Private Shared ReadOnly Windows As String() = {"App.Forms.frmMainEN", "App.Forms.frmMain"}
 
     ''' <summary>Lists the files through the window's own row builder, each under root.</summary>
     Private Shared Function List(ByVal f As Form, ByVal root As String, ByVal ParamArray files As String()) As DataGridView
         For Each file As String In files
-            Invoke(f, If(TypeOf f Is ns3.frmMain, "addRow", "AddImageIntoList"), file, root)
+            Invoke(f, If(TypeOf f Is App.Forms.frmMain, "addRow", "AddImageIntoList"), file, root)
         Next
         Return Part(f, "dvImages")
     End Function
@@ -40,8 +40,8 @@ Public Class RunTests
     End Function
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub LimitBoxesFollowTheirCheckBoxesAndFilterKeys(ByVal window As String)
         Ui.Run(Sub()
                    Dim f As Form = Open(window)
@@ -64,8 +64,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub StartRefusesWhatItCantRun(ByVal window As String)
         Dim folder As String = NewFolder()
         Dim image As String = MakeImage(Path.Combine(folder, "a.png"), 10, 10, ImageFormat.Png)
@@ -94,8 +94,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub RunFitsWidthAndHeightKeepingAspectAndSubfolders(ByVal window As String)
         Dim folder As String = NewFolder(), out As String = NewFolder()
         Dim wide As String = MakeImage(Path.Combine(folder, "wide.png"), 400, 200, ImageFormat.Png)
@@ -119,8 +119,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN", "q")>
-    <InlineData("ns3.frmMain", "collErrorFiles")>
+    <InlineData("App.Forms.frmMainEN", "q")>
+    <InlineData("App.Forms.frmMain", "collErrorFiles")>
     Public Sub RunFitsFileSizeAndFailsUnreadableOrUnfittableFiles(ByVal window As String, ByVal errorList As String)
         Dim folder As String = NewFolder(), out As String = NewFolder()
         Dim photo As String = MakeImage(Path.Combine(folder, "photo.jpg"), 300, 300, ImageFormat.Jpeg, True)
@@ -151,8 +151,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub CancelStopsTheRun(ByVal window As String)
         Dim folder As String = NewFolder()
         Dim images = Enumerable.Range(0, 20).Select(Function(i) MakeImage(Path.Combine(folder, i & ".png"), 300, 300, ImageFormat.Png)).ToArray()
@@ -171,8 +171,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN", "bg")>
-    <InlineData("ns3.frmMain", "backgroundWorker")>
+    <InlineData("App.Forms.frmMainEN", "bg")>
+    <InlineData("App.Forms.frmMain", "backgroundWorker")>
     Public Sub DuringARunAddFolderListsButStartAndClearAllWait(ByVal window As String, ByVal worker As String)
         Dim folder As String = Copies(100, 1000), more As String = NewFolder()
         MakeImage(Path.Combine(more, "late.png"), 10, 10, ImageFormat.Png)
@@ -196,8 +196,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub ARunFasterThanTheWindowFinishesEveryRow(ByVal window As String)
         Dim folder As String = Copies(1000, 20)
         Ui.Run(Sub()
@@ -210,8 +210,8 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("ns4.frmMainEN", "bg")>
-    <InlineData("ns3.frmMain", "backgroundWorker")>
+    <InlineData("App.Forms.frmMainEN", "bg")>
+    <InlineData("App.Forms.frmMain", "backgroundWorker")>
     Public Sub ClosingAsksWhileRowsArePendingOrARunIsBusy(ByVal window As String, ByVal worker As String)
         Dim folder As String = NewFolder()
         Dim images = Enumerable.Range(0, 20).Select(Function(i) MakeImage(Path.Combine(folder, i & ".png"), 300, 300, ImageFormat.Png)).ToArray()

@@ -39,12 +39,12 @@ End Class
 
 Public Class WebPageTests
     <Theory>
-    <InlineData("ns4.frmMainEN")>
-    <InlineData("ns3.frmMain")>
+    <InlineData("App.Forms.frmMainEN")>
+    <InlineData("App.Forms.frmMain")>
     Public Sub HomepageAndHelpShowTheAddressWhenNoBrowserTakesIt(ByVal window As String)
         Ui.Run(Sub()
                    Dim f As Form = Open(window)
-                   Dim site As String = If(window = "ns3.frmMain", ChineseWebsiteUrl, WebsiteUrl)
+                   Dim site As String = If(window = "App.Forms.frmMain", ChineseWebsiteUrl, WebsiteUrl)
                    Using answerer As New Answerer(DialogResult.OK)
                        Part(f, "btnHomepage").PerformClick()
                        Part(f, "btnHelp").PerformClick()

@@ -18,9 +18,9 @@ Namespace My
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()>  _
         Protected Overrides Sub OnCreateMainForm()
             If Global.System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "zh" Then
-                Me.MainForm = Global.ns3.frmMain
+                Me.MainForm = Global.App.Forms.frmMain
             Else
-                Me.MainForm = Global.ns4.frmMainEN
+                Me.MainForm = Global.App.Forms.frmMainEN
             End If
         End Sub
     End Class

@@ -1,6 +1,6 @@
 Imports System.Drawing.Imaging
 Imports App.Licensing
-Namespace ns3
+Namespace App.Forms
 Class frmMain
 
 

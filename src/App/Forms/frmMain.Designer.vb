@@ -1,4 +1,4 @@
-Namespace ns3
+Namespace App.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmMain
     Inherits System.Windows.Forms.Form

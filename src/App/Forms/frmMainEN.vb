@@ -9,7 +9,7 @@ Imports System.Collections.ObjectModel
 
 Imports App.Licensing
 
-Namespace ns4
+Namespace App.Forms
 Partial Class frmMainEN
     ''' <summary>
     ''' Settings handed to the background worker. FileNames and RootPaths are parallel lists in

@@ -1,6 +1,6 @@
-Namespace ns6
+Namespace App.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class frmRegisterEN
+Partial Class frmRegister
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -95,7 +95,7 @@ Partial Class frmRegisterEN
         Me.cmdGet.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.cmdGet.Size = New System.Drawing.Size(130, 29)
         Me.cmdGet.TabIndex = 34
-        Me.cmdGet.Text = "获取许可密钥 ..."
+        Me.cmdGet.Text = "购买注册码..."
         Me.cmdGet.UseVisualStyleBackColor = False
         '
         'Label2
@@ -108,7 +108,7 @@ Partial Class frmRegisterEN
         Me.Label2.TabIndex = 35
         Me.Label2.Text = "License Key:"
         '
-        'frmRegisterEN
+        'frmRegister
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -123,11 +123,11 @@ Partial Class frmRegisterEN
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "frmRegisterEN"
+        Me.Name = "frmRegister"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
-        Me.Text = "注册软件"
+        Me.Text = "产品注册"
         Me.ResumeLayout(False)
         Me.PerformLayout()
 

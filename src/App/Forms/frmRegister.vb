@@ -1,22 +1,22 @@
 Imports System.IO
 Imports System.Net
 Imports App.Licensing
-Namespace ns6
-Friend Class frmRegisterEN
+Namespace App.Forms
+Friend Class frmRegister
     Inherits System.Windows.Forms.Form
 
-    Private Sub frmRegisterEN_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmRegister_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CheckLicense()
         SetRegisteredStatus(IsRegistered)
     End Sub
 
-    Private Sub frmRegisterEN_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmRegister_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         If txtLicenseKey.Visible Then txtLicenseKey.Focus()
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         If txtLicenseKey.Text.Length = 0 Then
-            MsgBox("Please enter your license key." & Space(10), MsgBoxStyle.Exclamation, "信息")
+            MsgBox("请输入注册码！" & Space(10), MsgBoxStyle.Exclamation, "提示")
             txtLicenseKey.Focus()
         ElseIf Not ActivateLicense(txtLicenseKey.Text) Then
             txtLicenseKey.Focus()
@@ -25,7 +25,7 @@ Friend Class frmRegisterEN
         End If
     End Sub
     Private Sub cmdGet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGet.Click
-        System.Diagnostics.Process.Start(WebsiteUrl & "/purchase.html")
+        System.Diagnostics.Process.Start(ChineseWebsiteUrl & "/purchase.html")
     End Sub
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.Close()
@@ -33,14 +33,14 @@ Friend Class frmRegisterEN
 
     Private Sub SetRegisteredStatus(ByVal bRegistered As Boolean)
         If bRegistered Then
-            Me.Label1.Text = "本产品已获授权。"
-            Me.Label2.Text = "许可密钥: " & LicenseKey.Substring(0, 4) & New String("*"c, 12) & LicenseKey.Substring(16, 4)
+            Me.Label1.Text = "该产品已注册！"
+            Me.Label2.Text = "注册码: " & LicenseKey.Substring(0, 4) & New String("*"c, 12) & LicenseKey.Substring(16, 4)
             Me.Label2.Visible = True
             Me.txtLicenseKey.Visible = False
             Me.cmdOK.Enabled = False
             Me.cmdCancel.Text = "关闭"
         Else
-            Me.Label1.Text = "请从电子邮件中复制许可证密钥并将其粘贴到下面的字段中："
+            Me.Label1.Text = "请复制您的注册码并粘贴到下面的方框里:"
             Me.txtLicenseKey.Text = ""
             Me.txtLicenseKey.Visible = True
             Me.Label2.Visible = False

@@ -1,4 +1,4 @@
-Namespace ns4
+Namespace App.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmMainEN
     Inherits System.Windows.Forms.Form
