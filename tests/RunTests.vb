@@ -119,7 +119,7 @@ Public Class RunTests
     End Sub
 
     <Theory>
-    <InlineData("App.Forms.frmMainEN", "q")>
+    <InlineData("App.Forms.frmMainEN", "errorFiles")>
     <InlineData("App.Forms.frmMain", "collErrorFiles")>
     Public Sub RunFitsFileSizeAndFailsUnreadableOrUnfittableFiles(ByVal window As String, ByVal errorList As String)
         Dim folder As String = NewFolder(), out As String = NewFolder()

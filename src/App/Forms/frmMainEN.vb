@@ -24,7 +24,7 @@ Partial Class frmMainEN
         Public RootPaths As List(Of String)
     End Structure
 
-    Private bg As BackgroundWorker, q As New Collection(Of String)
+    Private bg As BackgroundWorker, errorFiles As New Collection(Of String)
 
     Public Sub New()
         InitializeComponent()
@@ -226,44 +226,44 @@ Partial Class frmMainEN
             End If
         End If
 
-        q.Clear()
+        errorFiles.Clear()
         ' Start and the list upkeep stay disabled until bg_RunWorkerCompleted: a busy worker can't
         ' run again, and progress reports address rows by their index.
         btnStart.Enabled = False
         btnClearAll.Enabled = False
 
-        Dim str1 As ProcessingOptions = New ProcessingOptions()
-        str1.FileNames = New List(Of String)
-        str1.RootPaths = New List(Of String)
+        Dim options As ProcessingOptions = New ProcessingOptions()
+        options.FileNames = New List(Of String)
+        options.RootPaths = New List(Of String)
 
         ' Every row is reset to pending, and the lists are copied here on the UI thread, so the
         ' worker gets row indexes without reading the grid.
         For Each r As DataGridViewRow In dvImages.Rows
-            str1.FileNames.Add(CStr(r.Cells("fileName").Value))
+            options.FileNames.Add(CStr(r.Cells("fileName").Value))
             ' The hidden column's Name is "root", not its field name, so lookups must use that
             ' string.
-            str1.RootPaths.Add(CStr(r.Cells("root").Value))
+            options.RootPaths.Add(CStr(r.Cells("root").Value))
             r.Cells("state").Value = 0
         Next
 
-        str1.SaveFolder = txtSaveLocation.Text
+        options.SaveFolder = txtSaveLocation.Text
 
         If chkSize.Checked = True Then
             If cboUnit.SelectedIndex = 0 Then
                 ' Floor drops partial bytes, so the limit never rounds up past what the user
                 ' typed.
-                str1.MaxFileSize = CInt(Math.Floor(Val(txtSize.Text) * 1024))
+                options.MaxFileSize = CInt(Math.Floor(Val(txtSize.Text) * 1024))
             Else
-                str1.MaxFileSize = CInt(Math.Floor(Val(txtSize.Text) * 1024 * 1024))
+                options.MaxFileSize = CInt(Math.Floor(Val(txtSize.Text) * 1024 * 1024))
             End If
         End If
-        If chkWidth.Checked = True Then str1.MaxWidth = CInt(Val(txtWidth.Text))
-        If chkHeight.Checked = True Then str1.MaxHeight = CInt(Val(txtHeight.Text))
+        If chkWidth.Checked = True Then options.MaxWidth = CInt(Val(txtWidth.Text))
+        If chkHeight.Checked = True Then options.MaxHeight = CInt(Val(txtHeight.Text))
 
         ' This switches btnExit into cancel mode until bg_RunWorkerCompleted restores it.
         btnExit.Text = "取消"
 
-        bg.RunWorkerAsync(str1)
+        bg.RunWorkerAsync(options)
 
         dvImages.Focus()
     End Sub
@@ -561,7 +561,7 @@ Partial Class frmMainEN
                 App.Imaging.ImageShrinker.Shrink(file, target, format, GetEncoder(format), options.MaxFileSize, options.MaxWidth, options.MaxHeight)
                 bg.ReportProgress(i, 1)
             Catch ex As Exception
-                q.Add(file)
+                errorFiles.Add(file)
                 bg.ReportProgress(i, -1)
             End Try
         Next
